@@ -18,7 +18,7 @@ Public Class ServicioPlatges
         Dim gestor As New Gestor
         Dim id_registro As Integer
         Try
-            id_registro = gestor.inserto("Localitat", "L_Nombre", "'" + Texto(nombre.ToString) + "','" + Texto(longitud) + "','" + Texto(latitud) + "'", "L_id")
+            id_registro = gestor.inserto("Localitat", "L_Nombre,L_longitud,L_latitud", "'" + Texto(nombre.ToString) + "','" + Texto(longitud) + "','" + Texto(latitud) + "'", "L_id")
             gestor.cerrar_conexiones()
             insertar_Localitat = id_registro
         Catch ex As Exception

@@ -10,7 +10,7 @@ Public Class Gestor
     Dim lector As SqlDataReader
     Dim comando As SqlCommand
     Sub New()
-        conexionSqlServer = New SqlConnection("Data Source=servidor.example\SQLEXPRESS;" + "Initial Catalog=DBPLATGES;Integrated Security=True")
+        conexionSqlServer = New SqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("DBPLATGES").ConnectionString)
         comando = New SqlCommand
     End Sub
     Public Function consultar(ByVal tabla As String, ByVal condicion As String) As SqlDataReader
