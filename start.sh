@@ -9,7 +9,7 @@ trap 'kill $(jobs -p) 2>/dev/null || true' EXIT
 dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll src/App_Data/DBPLATGES.sql &
 MONO_IOMAP=all fastcgi-mono-server4 /applications=/:"$PWD/src/" /socket=tcp:127.0.0.1:9000 &
 nginx -p "$PWD/" -c nginx.conf &
-for try in $(seq 60); do
+for try in $(seq 120); do
     curl -sf -o /dev/null 'http://127.0.0.1:8080/Platges.asmx?WSDL' && break
     sleep 1
 done
