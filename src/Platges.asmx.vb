@@ -100,9 +100,12 @@ Public Class ServicioPlatges
                 gestor.cerrar_conexiones()
                 borrar_Platges = 0
             Else
+                gestor_platja.cerrar_conexiones()
                 borrar_Platges = -1
             End If
         Catch ex As Exception
+            gestor_platja.cerrar_conexiones()
+            gestor.cerrar_conexiones()
             Return -1
         End Try
     End Function
@@ -144,8 +147,10 @@ Public Class ServicioPlatges
                 llista.Add(loc)
             End While
             gestor.cerrar_conexiones()
+            gestoraux.cerrar_conexiones()
             Return llista
         Else
+            gestor.cerrar_conexiones()
             Return llista
         End If
     End Function
@@ -172,11 +177,14 @@ Public Class ServicioPlatges
                 End If
                 llista.Add(loc)
                 gestor.cerrar_conexiones()
+                gestoraux.cerrar_conexiones()
                 GetLocalitat = llista
             Else
 
             End If
         Else
+            gestor.cerrar_conexiones()
+            GetLocalitat = llista
         End If
 
     End Function
@@ -192,12 +200,14 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
         dr = gestor.consultar("Usuari", "Where (idUsuari =" + Numero(id_usu) + ")")
         If dr.HasRows Then
             If dr.Read() Then
-                Dim U As New Usuari(id_usu, dr(1).ToString, dr(2).ToString, dr(3).ToString)
+                Dim U As New Usuari(id_usu, dr(1).ToString, "", dr(3).ToString)
                 gestor.cerrar_conexiones()
                 Return U
             Else
             End If
         Else
+            gestor.cerrar_conexiones()
+            Return New Usuari
         End If
     End Function
 
@@ -211,7 +221,7 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
         If pass <> "" Then
             dr = gestor.consultar("Usuari", "Where (Nom ='" + Texto(usuari) + "') and (Password = '" + Texto(pass) + "')")
         Else
-            dr = gestor.consultar("Usuari", "Where (Nom ='" + Texto(usuari) + "')")
+            dr = gestor.consultar("Usuari", "Where (Nom ='" + Texto(usuari) + "') and (Password = '')")
         End If
 
 
@@ -223,6 +233,8 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
             gestor.cerrar_conexiones()
             Return llista
         Else
+            gestor.cerrar_conexiones()
+            Return llista
         End If
 
     End Function
@@ -261,6 +273,8 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
             gestor.cerrar_conexiones()
             Return llista
         Else
+            gestor.cerrar_conexiones()
+            Return llista
         End If
 
     End Function
@@ -283,6 +297,8 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
             gestor.cerrar_conexiones()
             Return llista
         Else
+            gestor.cerrar_conexiones()
+            Return llista
         End If
 
     End Function
@@ -474,6 +490,7 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
             gestor.inserto("Platges", "P_Nombre,P_latitud,P_longitud,P_id_localitat,P_id_usuari", "'Platja Caló des Moro','38.9892','1.29218', 1,1", "P_id_localitat")
             gestor.inserto("Platges", "P_Nombre,P_latitud,P_longitud,P_id_localitat,P_id_usuari", "'Platja Es Puetó','38.9792','1.29729', 1,1", "P_id_localitat")
             gestor.inserto("Platges", "P_Nombre,P_latitud,P_longitud,P_id_localitat,P_id_usuari", "'Platja San Antonio / Es Regueró','38.975','1.30776', 1,1", "P_id_localitat")
+            gestor.cerrar_conexiones()
             Return True
         Catch ex As Exception
             Return False
@@ -522,6 +539,7 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
                 End While
             End If
             gestor.cerrar_conexiones()
+            gestor_platges.cerrar_conexiones()
             Return True
         Catch ex As Exception
             Return False
@@ -552,6 +570,8 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
                 End If
                 gestor.cerrar_conexiones()
             Next
+            gestor_usu.cerrar_conexiones()
+            gestor_comentaris.cerrar_conexiones()
             Return True
         Catch ex As Exception
             Return False

@@ -73,6 +73,7 @@ Public Class ServicioPlatgesTests
         Dim answer = Soap("GetLocalitat", "id_localitat", id)
         Assert.Equal({id.ToString()}, Values(answer, "GS_id"))
         Assert.Equal({name}, Values(answer, "GS_Nombre"))
+        Assert.NotNull(Soap("GetLocalitat", "id_localitat", 0).Element(Ns + "GetLocalitatResult"))
     End Sub
 
     <Fact> Sub InsertarPlatges_StoresTheBeachAsSent()
@@ -84,8 +85,10 @@ Public Class ServicioPlatgesTests
 
     <Fact> Sub GetPlatja_ReturnsEveryFieldOfTheBeach()
         Dim id = NewBeach(Unique("Cala Compte"), 4)
+        Number("insertarComentari", "usuari", 0, "platja", id, "comentari", "Sense usuari", "puntuacio", "3")
         Dim beach = Soap("GetPlatja", "id_platja", id).Descendants(Ns + "Platges").Single()
         Assert.Equal({id.ToString(), "38.89", "1.21", "4", "1"}, {"GS_id", "GS_latitud", "GS_longitud", "GS_id_localitat", "GS_id_usuari"}.Select(Function(f) beach.Element(Ns + f).Value))
+        Assert.NotNull(Soap("GetPlatja", "id_platja", 0).Element(Ns + "GetPlatjaResult"))
     End Sub
 
     <Fact> Sub GetPlatges_ListsEveryBeach()
@@ -153,19 +156,19 @@ Public Class ServicioPlatgesTests
         Assert.Equal({name}, Values(answer, "GS_Nombre"))
     End Sub
 
-    <Fact> Sub GetUsuari_ReturnsEveryFieldOfTheUser()
+    <Fact> Sub GetUsuari_ReturnsTheUserButNotThePassword()
         Dim name = Unique("Pere")
         Dim id = NewUser(name)
         Dim answer = Soap("GetUsuari", "id_usu", id)
-        Assert.Equal({id.ToString(), name, "clau", "Eivissa"}, {"GS_id", "GS_Nombre", "GS_pass", "GS_localidad"}.Select(Function(f) Values(answer, f)(0)))
+        Assert.Equal({id.ToString(), name, "", "Eivissa"}, {"GS_id", "GS_Nombre", "GS_pass", "GS_localidad"}.Select(Function(f) Values(answer, f)(0)))
     End Sub
 
     <Fact> Sub ActualitzoUsuari_ChangesTheUser()
         Dim id = NewUser(Unique("Toni"))
         Dim name = Unique("Antoni")
         Assert.Equal(1, Number("actualitzo_usuari", "id", id, "nombre", name, "pass", "nova", "localitat", "Sant Antoni"))
-        Dim answer = Soap("GetUsuari", "id_usu", id)
-        Assert.Equal({name, "nova", "Sant Antoni"}, {"GS_Nombre", "GS_pass", "GS_localidad"}.Select(Function(f) Values(answer, f)(0)))
+        Dim answer = Soap("Login", "usuari", name, "pass", "nova")
+        Assert.Equal({id.ToString(), "Sant Antoni"}, {"GS_id", "GS_localidad"}.Select(Function(f) Values(answer, f)(0)))
     End Sub
 
     <Fact> Sub InsertarComentari_AddsTheCommentAndScore()
@@ -225,11 +228,11 @@ Public Class ServicioPlatgesTests
         Assert.Equal({"1", "2", "3", "4", "5"}, Values(answer, "GS_puntuacio"))
     End Sub
 
-    <Fact> Sub Login_WrongPasswordFindsNoOne_EmptyPasswordFindsByName()
+    <Fact> Sub Login_WrongOrEmptyPasswordFindsNoOne()
         Dim name = Unique("Margalida")
-        Dim id = NewUser(name)
-        Assert.Empty(Values(Soap("Login", "usuari", name, "pass", "dolenta"), "GS_id"))
-        Assert.Equal({id.ToString()}, Values(Soap("Login", "usuari", name, "pass", ""), "GS_id"))
+        NewUser(name)
+        Assert.Empty(Soap("Login", "usuari", name, "pass", "dolenta").Element(Ns + "LoginResult").Elements())
+        Assert.Empty(Soap("Login", "usuari", name, "pass", "").Element(Ns + "LoginResult").Elements())
     End Sub
 
     <Fact> Sub BorrarPlatges_OfABeachWithCommentsAnswersMinusOneAndKeepsIt()

@@ -24,7 +24,7 @@ Public Class Gestor
     End Function
     Function cerrar_conexiones()
         conexionSqlServer.Close()
-        lector.Close()
+        If lector IsNot Nothing Then lector.Close()
     End Function
     Public Function consulta_dina(ByVal seleccion As String, ByVal tabla As String, ByVal condicion As String) As SqlDataReader
         If comando.Parameters.Count > 0 Then
@@ -48,7 +48,7 @@ Public Class Gestor
 
             Return True
         Catch ex As Exception
-            Return True
+            Return False
         End Try
 
     End Function
