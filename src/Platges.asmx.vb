@@ -192,10 +192,7 @@ Public Class ServicioPlatges
     <WebMethod()> _
 Public Function GetUsuari(ByVal id_usu As String) As Usuari
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
         Dim dr As SqlDataReader
-        Dim arraycomentaris As New ArrayList
 
         dr = gestor.consultar("Usuari", "Where (idUsuari =" + Numero(id_usu) + ")")
         If dr.HasRows Then
@@ -214,8 +211,6 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
     <WebMethod()> _
     Public Function Login(ByVal usuari As String, ByVal pass As String) As List(Of Usuari)
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
         Dim dr As SqlDataReader
         Dim llista As New List(Of Usuari)
         If pass <> "" Then
@@ -242,9 +237,6 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
     <WebMethod()> _
     Public Function Registre(ByVal usuari As String, ByVal pass As String, localidad As String) As Integer
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
-        Dim llista As New List(Of Usuari)
         Try
             Dim id_registre As Integer
             id_registre = gestor.inserto("Usuari", "Nom,Password,Localitat", "'" + Texto(usuari) + "','" + Texto(pass) + "','" + Texto(localidad) + "'", "idUsuari")
@@ -306,15 +298,11 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
     <WebMethod()> _
     Public Function GetComentarisPlatjaObj(ByVal platja As Platges) As Platges
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
         Dim dr As SqlDataReader
-        Dim llista As New List(Of PlatjaUsuariComentari)
         dr = gestor.consultar("PlatjaUsuariComentari", "Where (PUC_id_platja = " + Numero(platja.GS_id) + ")")
         If dr.HasRows Then
             While dr.Read()
                 Dim usu As New Usuari(GetUsuari(dr(0).ToString).GS_id, GetUsuari(dr(0).ToString).GS_Nombre, GetUsuari(dr(0).ToString).GS_pass, GetUsuari(dr(0).ToString).GS_localidad)
-                Dim comentaris As New PlatjaUsuariComentari(dr(0).ToString, dr(2).ToString, dr(3).ToString)
 
                 platja.addComentari(usu, dr(2).ToString, dr(3).ToString)
             End While
@@ -328,8 +316,6 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
     <WebMethod()> _
     Public Function GetComentarisPlatja(ByVal id_platja As String) As List(Of PlatjaUsuariComentari)
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
         Dim dr As SqlDataReader
         Dim llista As New List(Of PlatjaUsuariComentari)
         dr = gestor.consulta_dina("  Usuari.Nom, PlatjaUsuariComentari.PUC_Comentari, PlatjaUsuariComentari.PUC_puntuacio", "Usuari INNER JOIN  PlatjaUsuariComentari ON Usuari.idUsuari = PlatjaUsuariComentari.PUC_id_usuari", "Where (PlatjaUsuariComentari.PUC_id_platja = " + Numero(id_platja) + ")")
@@ -348,8 +334,6 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
     <WebMethod()> _
     Public Function GetComentarisUsuari(ByVal usu As Usuari) As ArrayList
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
         Dim dr As SqlDataReader
         Dim arraycomentaris As New ArrayList
         dr = gestor.consultar("PlatjaUsuariComentari", "Where (PUC_id_usuari = " + Numero(usu.GS_id) + ")")
@@ -367,10 +351,7 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
     <WebMethod()> _
     Public Function GetIconesPlatges(ByVal platja As Platges) As Platges
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
         Dim dr As SqlDataReader
-        Dim arraycomentaris As New ArrayList
         dr = gestor.consultar("IconesPlatges", "WHERE (IP_id_platja = " + Numero(platja.GS_id) + ")")
         If dr.HasRows Then
             While dr.Read()
@@ -387,8 +368,6 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
     <WebMethod()> _
     Public Function GetIconIdPlatges(ByVal id_platja As String) As List(Of Icones)
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
         Dim dr As SqlDataReader
         Dim llista_icones As New List(Of Icones)
         dr = gestor.consultar("IconesPlatges", "WHERE (IP_id_platja = " + Numero(id_platja) + ")")
@@ -408,8 +387,6 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
     Public Function GetPlatgesLocalitat(ByVal id_localitat As String) As List(Of ServicioWebSoap.Platges)
 
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
         Dim dr As SqlDataReader
         Dim llista_platges As New List(Of Platges)
         dr = gestor.consultar("Platges", "WHERE   (P_id_localitat = " + Numero(id_localitat) + ")")
@@ -429,10 +406,6 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
     <WebMethod()> _
     Public Function TEST_AFEGIR_PLATGES() As Boolean
         Dim gestor As New Gestor
-        Dim gestorcominatris As New Gestor
-        Dim gestoraux As New Gestor
-        Dim dr As SqlDataReader
-        Dim llista As New List(Of Platges)
         Try
             gestor.inserto("Platges", "P_Nombre,P_latitud,P_longitud,P_id_localitat,P_id_usuari", "'Cala carbó','38.8947','1.21816',4,1", "P_id_localitat")
             gestor.inserto("Platges", "P_Nombre,P_latitud,P_longitud,P_id_localitat,P_id_usuari", "'Cala Codolà', '38.9482', '1.22789',4,1", "P_id_localitat")
@@ -504,7 +477,6 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
         Dim gestor As New Gestor
         Dim gestor_platges As New Gestor
         Dim dr As SqlDataReader
-        Dim llista_platges As New List(Of Platges)
         Try
             dr = gestor.consultar("Platges", "")
 
@@ -552,7 +524,6 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
         Dim gestor_usu As New Gestor
         Dim gestor_comentaris As New Gestor
         Dim dr As SqlDataReader
-        Dim llista As New List(Of Platges)
         Try
             For index As Integer = 1 To 5
                 Dim id_registre As String
@@ -561,11 +532,9 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
 
                 dr = gestor.consultar("Platges", "")
                 If dr.HasRows Then
-                    Dim j As Integer = 0
                     While dr.Read()
                         Dim pl As New Platges(dr(0).ToString, dr(1).ToString, dr(2).ToString, dr(3).ToString, dr(4).ToString, dr(5).ToString)
                         gestor_comentaris.inserto("PlatjaUsuariComentari", "PUC_id_usuari,PUC_id_platja,PUC_Comentari,PUC_Puntuacio", "'" + id_registre + "','" + pl.GS_id + "','La platja Esta molt bé','" & index & "'", "PUC_id")
-                        j += 1
                     End While
                 End If
                 gestor.cerrar_conexiones()

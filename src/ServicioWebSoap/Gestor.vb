@@ -5,7 +5,6 @@ Imports System.Xml.Serialization
 Imports System.Data.SqlClient
 Namespace ServicioWebSoap
 Public Class Gestor
-    Dim consulta$
     Dim conexionSqlServer As SqlConnection
     Dim lector As SqlDataReader
     Dim comando As SqlCommand
