@@ -373,8 +373,8 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
         dr = gestor.consultar("IconesPlatges", "WHERE (IP_id_platja = " + Numero(id_platja) + ")")
         If dr.HasRows Then
             While dr.Read()
-                Dim onada As New Icones(dr(0).ToString, dr(1).ToString)
-                llista_icones.Add(onada)
+                Dim icona As New Icones(dr(0).ToString, dr(1).ToString)
+                llista_icones.Add(icona)
             End While
 
         End If
@@ -392,8 +392,8 @@ Public Function GetUsuari(ByVal id_usu As String) As Usuari
         dr = gestor.consultar("Platges", "WHERE   (P_id_localitat = " + Numero(id_localitat) + ")")
         If dr.HasRows Then
             While dr.Read()
-                Dim onada As New Platges(dr(0).ToString, dr(1).ToString, dr(2).ToString, dr(3).ToString, dr(4).ToString, dr(5).ToString)
-                llista_platges.Add(onada)
+                Dim pl As New Platges(dr(0).ToString, dr(1).ToString, dr(2).ToString, dr(3).ToString, dr(4).ToString, dr(5).ToString)
+                llista_platges.Add(pl)
             End While
 
         End If

@@ -63,8 +63,8 @@ Public Class Gestor
             Return -1
         End Try
     End Function
-    Function inserto(ByVal tabla As String, ByVal actualizo As String, ByVal VALORES As String, ByVal campo_res As String) As Integer
-        comando.CommandText = "INSERT INTO " & tabla & " (" & actualizo & ") VALUES (" & VALORES + ")"
+    Function inserto(ByVal tabla As String, ByVal campos As String, ByVal VALORES As String, ByVal campo_res As String) As Integer
+        comando.CommandText = "INSERT INTO " & tabla & " (" & campos & ") VALUES (" & VALORES + ")"
         conexionSqlServer.Close()
         conexionSqlServer.Open()
         comando.Connection = conexionSqlServer
