@@ -44,7 +44,6 @@ Public Class Usuari
         id = ""
         Nombre = ""
         password = ""
-        password = ""
         localidad = ""
 
     End Sub
